@@ -133,6 +133,9 @@ Module MDL_DL15_001
     ''' </summary>
     Public m_JokenSql As New StringBuilder
 
+    Public m_Joken As Joken
+    Public m_dtDenpyo, m_dtPrintOn, m_dtMeisai As DataTable
+
     ''------------------------------------------------------------------------------------------
     '''　<summary>
     '''　　　伝票データ取得
