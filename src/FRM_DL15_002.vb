@@ -89,6 +89,8 @@ Public Class FRM_DL15_002
             ' when F5 is pressed without leaving the box.
             Call txtJyuNoFr_Validated(Nothing, Nothing)
             Call txtJyuNoTo_Validated(Nothing, Nothing)
+            ' The ranges are checked before txtDenNoFr_Validated raises 売上No To to From.
+            If ErrCheck(strMsg) < 0 Then Exit Sub
             Call txtDenNoFr_Validated(Nothing, Nothing)
 
             ' Exit Sub inside Try still runs Finally, so the message SetJoken filled in is shown
