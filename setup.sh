@@ -26,9 +26,12 @@ psql_pg() { su postgres -c "psql -v ON_ERROR_STOP=1 -qtAc \"$1\""; }
 PGPASSWORD=miterio psql -v ON_ERROR_STOP=1 -q -h localhost -U miterio -d miterio \
     -f src/Schema.sql -f stubs/isnull.sql
 
-# CUPS with one cups-pdf queue "PDF" as the default printer (output in ~/PDF)
+# CUPS with the cups-pdf queue "PDF" as the default printer (output in ~/PDF), and a second queue "PDF2"
+# that the tests choose in place of the default
 pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
 for i in $(seq 30); do lpstat -r >/dev/null 2>&1 && break; sleep 1; done
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E
+lpstat -p PDF2 >/dev/null 2>&1 || lpadmin -p PDF2 -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E
 lpadmin -d PDF
+lpoptions -d PDF >/dev/null
 echo "setup: done"

@@ -46,8 +46,9 @@ Public Class PrinterCheckTests
     <Fact>
     Public Sub SavedInstalledPrinterIsUsed()
         Dim other As String = "", found As Boolean
-        Assert.Equal("PDF", Com02_CheckWanPrinter("PDF", other, found))
+        Assert.Equal("PDF2", Com02_CheckWanPrinter("PDF2", other, found))
         Assert.True(found)
+        Assert.Equal("PDF", other)
     End Sub
 
     <Fact>

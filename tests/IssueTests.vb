@@ -16,14 +16,18 @@ Public Class IssueTests
                        f.btnAllCancel.PerformClick()
                        f.spdBody_Sheet1.AddSelection(0, 0, 1, 6)
                        f.spdBody_Sheet1.AddSelection(2, 0, 1, 6)
+                       Com05_IniSet(gstrMyPgIniFullPath, "FRM_DL15_001", "ZenkaiPrinterName", "PDF2")
                        Dim doc As AdvanceSoftware.VBReport8.ReportDocument = Nothing
+                       Dim printerDuring As String = ""
                        TestUi.OnDialog(Of FRM_COM01_Preview)(Sub(p)
                                                                  doc = p.ViewerControl1.Document
+                                                                 printerDuring = SystemDefaultPrinter()
                                                                  p.btnClose.PerformClick()
                                                              End Sub)
                        Press(f, Keys.F10)
 
                        Assert.Empty(TestUi.Messages)
+                       Assert.Equal({"PDF2", "PDF"}, {printerDuring, SystemDefaultPrinter()})
                        Assert.Equal(3, doc.Pages.Count)
                        Dim pages = doc.Pages
                        Assert.Equal({"000001502", "000001502", "000001501"}, pages.Select(Function(p) p.CellText("**売上No", 0, 0)))
@@ -36,6 +40,14 @@ Public Class IssueTests
                        Assert.Equal({"1", "1", "0"}, {Issued(501), Issued(502), Issued(503)})
                    End Sub)
     End Sub
+
+    ' The system's default printer as CUPS reports it (Mono keeps the one it first read).
+    Private Shared Function SystemDefaultPrinter() As String
+        Dim psi As New ProcessStartInfo("lpstat", "-d") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using prc As Process = Process.Start(psi)
+            Return prc.StandardOutput.ReadToEnd().Split(":"c).Last().Trim()
+        End Using
+    End Function
 
     <Fact>
     Public Sub DirectPrintPrintsTheGivenSlipAndEnds()
