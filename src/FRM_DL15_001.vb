@@ -284,19 +284,19 @@ Public Class FRM_DL15_001
             'スタイル
             If AddNamedStyle_Text(Me.spdBody, C_STYLENAME_TEXT, strMsg, 255, True, FarPoint.Win.Spread.CellHorizontalAlignment.General, FarPoint.Win.Spread.CellVerticalAlignment.Center) <> 0 Then
 
-                Exit Function
+                Exit Try
             End If
             If AddNamedStyle_Text(Me.spdBody, C_STYLENAME_TEXT_RIGHT, strMsg, 255, True, FarPoint.Win.Spread.CellHorizontalAlignment.Right, FarPoint.Win.Spread.CellVerticalAlignment.Center) <> 0 Then
 
-                Exit Function
+                Exit Try
             End If
             If AddNamedStyle_Text(Me.spdBody, C_STYLENAME_TEXT_CENTER, strMsg, 255, True, FarPoint.Win.Spread.CellHorizontalAlignment.Center, FarPoint.Win.Spread.CellVerticalAlignment.Center) <> 0 Then
 
-                Exit Function
+                Exit Try
             End If
             If AddNamedStyle_Currency(Me.spdBody, C_STYLENAME_CURRENCY, 0, -99999999999999.0, 99999999999999.0, True, strMsg, True, True, True, FarPoint.Win.Spread.CellHorizontalAlignment.Right, FarPoint.Win.Spread.CellVerticalAlignment.Center, CType(2, FarPoint.Win.Spread.CellType.LeadingZero)) <> 0 Then
 
-                Exit Function
+                Exit Try
             End If
 
             intRet = RTN_OK
@@ -974,7 +974,7 @@ Public Class FRM_DL15_001
                     If PrintDenpyo(CInt(drwk(r).Item("DATA_NO"))) < 0 Then
                         ' An early exit leaves the progress form open. The caller's Finally closes
                         ' it.
-                        Exit Function
+                        Exit Try
                     End If
 
                     If m_frmSyori Is Nothing Then
@@ -984,7 +984,7 @@ Public Class FRM_DL15_001
                         If m_frmSyori.CancelClicked Then
                             PO_ErrMsg = "処理を中止しました。"
 
-                            Exit Function
+                            Exit Try
                         End If
                     End If
 

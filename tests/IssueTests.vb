@@ -74,6 +74,28 @@ Public Class IssueTests
     End Sub
 
     <Fact>
+    Public Sub ASlipThatFailsToPrintStopsTheRunAndNothingIsMarkedIssued()
+        TestUi.Run(Sub()
+                       Start()
+                       AddSlip(801, "T001", "20261220")
+                       AddSlip(802, "T001", "20261221")
+                       Dim f As FRM_DL15_001 = ShowMain()
+                       f.txtHaitYmdFr.Text = "20261201"
+                       Press(f, Keys.F1)
+                       Exec("DELETE FROM D12_URI_BD WHERE KAISYA_CD = @p0 AND DATA_NO = 801", KAI)
+                       Dim previewed As Boolean = False
+                       TestUi.OnDialog(Of FRM_COM01_Preview)(Sub(p)
+                                                                 previewed = True
+                                                                 p.Close()
+                                                             End Sub)
+                       Press(f, Keys.F10)
+                       Assert.Single(TestUi.Messages)
+                       Assert.False(previewed)
+                       Assert.Equal({"0", "0"}, {Issued(801), Issued(802)})
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub MissingTemplateIsReportedBeforeAnythingIsPrinted()
         TestUi.Run(Sub()
                        Start()
