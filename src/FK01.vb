@@ -25,13 +25,13 @@ Public Module FK01
     Public gcnnMain As Com01Def
 
     ''' <summary>運用設定：消費税行の行No</summary>
-    Public gunyTAX_LAST_LINE_NO As Integer = 999
+    Public gunyTAX_LAST_LINE_NO As Integer
     ''' <summary>運用設定：入数・ケース数を使うか</summary>
-    Public gunyUSE_IRISU_CASE As FKDef.genmKyokaKbn = FKDef.genmKyokaKbn.Nasi
+    Public gunyUSE_IRISU_CASE As FKDef.genmKyokaKbn
     ''' <summary>運用設定：数量の小数桁数</summary>
-    Public gKetaSUR_SYOSU_DISP As Integer = 0
+    Public gKetaSUR_SYOSU_DISP As Integer
     ''' <summary>運用設定：規格・型番の見出し</summary>
-    Public gstrKIKAKU_TITLE As String = "規格"
+    Public gstrKIKAKU_TITLE As String
 
     ''' <summary>運用設定を持つプログラムID（全プログラム共通）</summary>
     Private Const C_UNYO_COMMON As String = "COMMON"
@@ -116,19 +116,19 @@ Public Module FK01
     End Function
 
     ''' <summary>
-    ''' 全プログラム共通の運用設定を読む。行が無い設定は既定値のまま
+    ''' 全プログラム共通の運用設定を読む。行が無い設定は既定値
     ''' </summary>
     Private Function FK01_ReadUnyoCommon(ByRef PO_ErrMsg As String) As Integer
-        Dim strWk As String = ""
+        Dim strWk(3) As String
+        Dim astrKey() As String = {"TAX_LAST_LINE_NO", "USE_IRISU_CASE", "SUR_SYOSU_DISP", "KIKAKU_TITLE"}
+        For i As Integer = 0 To astrKey.Length - 1
+            If FK01_GetUnyoInfoOne(C_UNYO_COMMON, "", astrKey(i), strWk(i), PO_ErrMsg, "", "", "") <> RTN_OK Then Return RTN_ERR
+        Next
 
-        If FK01_GetUnyoInfoOne(C_UNYO_COMMON, "", "TAX_LAST_LINE_NO", strWk, PO_ErrMsg, "", "", "") <> RTN_OK Then Return RTN_ERR
-        If strWk <> "" Then gunyTAX_LAST_LINE_NO = CInt(strWk)
-        If FK01_GetUnyoInfoOne(C_UNYO_COMMON, "", "USE_IRISU_CASE", strWk, PO_ErrMsg, "", "", "") <> RTN_OK Then Return RTN_ERR
-        If strWk <> "" Then gunyUSE_IRISU_CASE = CType(CInt(strWk), FKDef.genmKyokaKbn)
-        If FK01_GetUnyoInfoOne(C_UNYO_COMMON, "", "SUR_SYOSU_DISP", strWk, PO_ErrMsg, "", "", "") <> RTN_OK Then Return RTN_ERR
-        If strWk <> "" Then gKetaSUR_SYOSU_DISP = CInt(strWk)
-        If FK01_GetUnyoInfoOne(C_UNYO_COMMON, "", "KIKAKU_TITLE", strWk, PO_ErrMsg, "", "", "") <> RTN_OK Then Return RTN_ERR
-        If strWk <> "" Then gstrKIKAKU_TITLE = strWk
+        gunyTAX_LAST_LINE_NO = If(strWk(0) <> "", CInt(strWk(0)), 999)
+        gunyUSE_IRISU_CASE = If(strWk(1) <> "", CType(CInt(strWk(1)), FKDef.genmKyokaKbn), FKDef.genmKyokaKbn.Nasi)
+        gKetaSUR_SYOSU_DISP = If(strWk(2) <> "", CInt(strWk(2)), 0)
+        gstrKIKAKU_TITLE = If(strWk(3) <> "", strWk(3), "規格")
 
         Return RTN_OK
     End Function

@@ -4,7 +4,8 @@ Public Class IssueTests
     Public Sub F10PrintsTheSelectedSlipsSortedByCustomerAndMarksThemIssued()
         TestUi.Run(Sub()
                        Start()
-                       gKetaSUR_SYOSU_DISP = 3
+                       Exec("INSERT INTO S01_UNYO (KAISYA_CD, PG_ID, KEY_NM, DATA) VALUES (@p0, 'COMMON', 'SUR_SYOSU_DISP', '3'), (@p0, 'COMMON', 'USE_IRISU_CASE', '1')", KAI)
+                       Initialize()
                        AddSlip(501, "T002", "20261222")
                        AddSlip(503, "T001", "20261221")
                        AddSlip(502, "T001", "20261220", lineCount:=20)
@@ -35,7 +36,7 @@ Public Class IssueTests
                        Assert.Equal({1, 0, 1}, pages.Select(Function(p) p.Images.Count))
                        Assert.Equal({"1", "19", "20", ""}, {pages(0).CellText("**行No", 0, 0), pages(0).CellText("**行No", 0, 36),
                                                              pages(1).CellText("**行No", 0, 0), pages(1).CellText("**行No", 0, 2)})
-                       Assert.Equal("12.5", pages(0).CellText("**数量", 0, 0).TrimEnd())
+                       Assert.Equal({"12.5  ", "入数"}, {pages(0).CellText("**数量", 0, 0), pages(0).CellText("**タイトル_入数", 0, 0)})
                        Assert.True(File.Exists(Path.Combine(gstrMyTmpDirNm, "出荷検品リスト.xlsx")))
                        Assert.Equal({"1", "1", "0"}, {Issued(501), Issued(502), Issued(503)})
                    End Sub)

@@ -9,9 +9,8 @@ Public Module TestData
         "M21_BUKA", "M29_TANTO", "M32_TOKSK", "M33_NOUNYUSAKI", "M40_HIN", "M50_SOUKO", "C06_DENKU", "S01_UNYO"}
 
     Public Sub Start(ParamArray args() As String)
-        Dim msg As String = ""
-        Assert.True(FK01_Initialize(args, msg) = RTN_OK, msg)
-        gstrKaiCd = KAI
+        Com05_IniSet(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MiteRio.ini"), "Kaisya", "KaisyaCd", KAI)
+        Initialize(args)
         For Each t As String In Tables
             Exec("DELETE FROM " & t & " WHERE KAISYA_CD = @p0", KAI)
         Next
@@ -19,6 +18,12 @@ Public Module TestData
         Exec("INSERT INTO M02_KAISYA (KAISYA_CD, KAISYA_NM) VALUES (@p0, '見本商事')", KAI)
         Exec("INSERT INTO M32_TOKSK (KAISYA_CD, TOKSK_CD, TOKSK_NM1, TOKSK_RM) VALUES (@p0, 'T001', '一番商店', '一番'), (@p0, 'T002', '二番商店', '二番')", KAI)
         Exec("INSERT INTO M50_SOUKO (KAISYA_CD, SOUKO_CD, SOUKO_RM) VALUES (@p0, 'S1', '本社倉庫')", KAI)
+    End Sub
+
+    ''' <summary>The start's own set-up.</summary>
+    Public Sub Initialize(ParamArray args() As String)
+        Dim msg As String = ""
+        Assert.True(FK01_Initialize(args, msg) = RTN_OK, msg)
     End Sub
 
     Public Sub Exec(ByVal sql As String, ParamArray values() As Object)
