@@ -78,14 +78,10 @@ Public Module Com05
     ''' <summary>
     ''' ファイルがあるか
     ''' </summary>
-    ''' <param name="PI_MsgOn">True のとき、無ければメッセージを表示する</param>
+    ''' <param name="PI_Reserve">予備（呼び出し側の形に合わせたもの。使わない）</param>
     ''' <returns>0=ある、0以外=無い</returns>
-    Public Function Com05_CheckFileExist(ByVal PI_Path As String, ByVal PI_MsgOn As Boolean) As Integer
-        If File.Exists(PI_Path) Then Return 0
-        If PI_MsgOn Then
-            MessageBox.Show("ファイルがありません" & vbCrLf & "(" & PI_Path & ")", gstrPgNm, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-        End If
-        Return -1
+    Public Function Com05_CheckFileExist(ByVal PI_Path As String, ByVal PI_Reserve As Boolean) As Integer
+        Return If(File.Exists(PI_Path), 0, -1)
     End Function
 
 End Module

@@ -12,13 +12,9 @@ Public Module Com06
     ''' <summary>
     ''' SQL の文字列リテラル（'…'）に入れられる文字列にする（' を重ねる）
     ''' </summary>
-    ''' <param name="PI_Like">True のとき LIKE の % _ \ も文字として扱うようにする</param>
-    Public Function Com06_ForSql(ByVal PI_Text As String, ByVal PI_Like As Boolean) As String
-        Dim strRet As String = PI_Text.Replace("'", "''")
-        If PI_Like Then
-            strRet = strRet.Replace("\", "\\").Replace("%", "\%").Replace("_", "\_")
-        End If
-        Return strRet
+    ''' <param name="PI_Reserve">予備（呼び出し側の形に合わせたもの。使わない）</param>
+    Public Function Com06_ForSql(ByVal PI_Text As String, ByVal PI_Reserve As Boolean) As String
+        Return PI_Text.Replace("'", "''")
     End Function
 
     ''' <summary>

@@ -7,12 +7,9 @@ Namespace AdvanceSoftware.VBReport8
 
     Public Class ReportErrorEventArgs
         Inherits EventArgs
-        ''' <summary>1 = template missing or unreadable, 2 = sheet missing, 3 = marker missing, 4 = no page started.</summary>
-        Public ReadOnly Property ErrorCode As Integer
         Public ReadOnly Property Message As String
 
-        Public Sub New(ByVal PI_ErrorCode As Integer, ByVal PI_Message As String)
-            ErrorCode = PI_ErrorCode
+        Public Sub New(ByVal PI_Message As String)
             Message = PI_Message
         End Sub
     End Class
@@ -47,19 +44,19 @@ Namespace AdvanceSoftware.VBReport8
             container.Add(Me)
         End Sub
 
-        Friend Sub RaiseReportError(ByVal PI_ErrorCode As Integer, ByVal PI_Message As String)
-            RaiseEvent [Error](Me, New ReportErrorEventArgs(PI_ErrorCode, PI_Message))
+        Friend Sub RaiseReportError(ByVal PI_Message As String)
+            RaiseEvent [Error](Me, New ReportErrorEventArgs(PI_Message))
         End Sub
 
         ''' <summary>The cell of marker "**name" on the current page, moved dx columns right and dy rows down.</summary>
         Public Function Cell(ByVal PI_Name As String, Optional ByVal PI_Dx As Integer = 0, Optional ByVal PI_Dy As Integer = 0) As ReportCell
             Dim ptMarker As Point
             If m_Page Is Nothing Then
-                RaiseReportError(4, "ページが開始されていません (" & PI_Name & ")")
+                RaiseReportError("ページが開始されていません (" & PI_Name & ")")
                 Return New ReportCell(Nothing, 0, 0)
             End If
             If Not m_Page.Markers.TryGetValue(PI_Name, ptMarker) Then
-                RaiseReportError(3, "セル名が見つかりません (" & PI_Name & ")")
+                RaiseReportError("セル名が見つかりません (" & PI_Name & ")")
                 Return New ReportCell(Nothing, 0, 0)
             End If
             Return New ReportCell(m_Page, ptMarker.Y + PI_Dy, ptMarker.X + PI_Dx)
@@ -70,7 +67,7 @@ Namespace AdvanceSoftware.VBReport8
             If m_Documents.ContainsKey(PI_SheetNm) Then
                 Return m_Documents(PI_SheetNm)
             End If
-            RaiseReportError(2, "出力されたシートがありません (" & PI_SheetNm & ")")
+            RaiseReportError("出力されたシートがありません (" & PI_SheetNm & ")")
             Return Nothing
         End Function
     End Class
@@ -95,7 +92,7 @@ Namespace AdvanceSoftware.VBReport8
             Try
                 m_Owner.m_Template = New ClosedXML.Excel.XLWorkbook(m_Owner.FileName.Replace("\"c, Path.DirectorySeparatorChar))
             Catch ex As Exception
-                m_Owner.RaiseReportError(1, "デザインファイルを開けません (" & m_Owner.FileName & ")" & vbCrLf & ex.Message)
+                m_Owner.RaiseReportError("デザインファイルを開けません (" & m_Owner.FileName & ")" & vbCrLf & ex.Message)
                 Throw
             End Try
         End Sub
@@ -116,7 +113,7 @@ Namespace AdvanceSoftware.VBReport8
         Public Sub Start(ByVal PI_SheetNm As String, ByVal PI_PageNm As String)
             Dim wsTemplate As ClosedXML.Excel.IXLWorksheet = Nothing
             If m_Owner.m_Template Is Nothing OrElse Not m_Owner.m_Template.TryGetWorksheet(PI_SheetNm, wsTemplate) Then
-                m_Owner.RaiseReportError(2, "デザインファイルにシートがありません (" & PI_SheetNm & ")")
+                m_Owner.RaiseReportError("デザインファイルにシートがありません (" & PI_SheetNm & ")")
                 Throw New InvalidOperationException("デザインファイルにシートがありません (" & PI_SheetNm & ")")
             End If
             m_Owner.m_SheetNm = PI_SheetNm
@@ -289,15 +286,6 @@ Namespace AdvanceSoftware.VBReport8
             Return CellText(Markers(PI_Name).Y + PI_Dy, Markers(PI_Name).X + PI_Dx)
         End Function
 
-        ''' <summary>The page-relative place (X = column, Y = row) of the first cell showing exactly this text, or Point.Empty.</summary>
-        Public Function FindText(ByVal PI_Text As String) As Point
-            For r As Integer = 1 To RowCount
-                For c As Integer = 1 To Document.ColumnCount
-                    If CellText(r, c) = PI_Text Then Return New Point(c, r)
-                Next
-            Next
-            Return Point.Empty
-        End Function
     End Class
 
     ''' <summary>Shows a document's pages one below the other and prints them.</summary>
