@@ -383,7 +383,6 @@ Public Class FRM_DL15_001
 
             Me.spdBody.Visible = False
             If m_frmSyori Is Nothing Then
-            Else
                 m_frmSyori = New FRM_COM09_001(Me, True, {"データ取得中", "データ表示中"})
                 m_frmSyori.SetBarValue(1, 0, 0)
             End If

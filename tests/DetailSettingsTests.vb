@@ -53,13 +53,19 @@ Public Class DetailSettingsTests
                                d.txtDenNoTo.Text = "20"
                                d.btnOk.PerformClick()
                                stillOpen = d.Visible
+                               ' F5 in the 受注No To box checks the order numbers once both are padded.
+                               d.txtDenNoTo.Text = "30"
+                               d.txtJyuNoFr.Text = "100"
+                               d.txtJyuNoTo.Text = "99"
+                               Press(d, Keys.F5)
+                               stillOpen = stillOpen And d.Visible
                                Press(d, Keys.Escape)
                            End Sub)
                        f.btnSyosai.PerformClick()
 
                        Assert.True(stillOpen)
-                       Assert.Equal({"売上Noの範囲指定が不正です"}, TestUi.Messages)
-                       Assert.Equal({"", ""}, {m_Joken.DenNoFr, m_Joken.DenNoTo})
+                       Assert.Equal({"売上Noの範囲指定が不正です", "受注Noの範囲指定が不正です"}, TestUi.Messages)
+                       Assert.Equal({"", "", "", ""}, {m_Joken.DenNoFr, m_Joken.DenNoTo, m_Joken.JyuNoFr, m_Joken.JyuNoTo})
                    End Sub)
     End Sub
 

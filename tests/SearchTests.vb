@@ -27,6 +27,20 @@ Public Class SearchTests
                        f.txtHaitYmdFr.Text = "20270101"
                        Press(f, Keys.F1)
                        Assert.Equal({"集計結果は０件でした。"}, TestUi.Messages)
+
+                       ' 中止 in the progress window stops the search and the list stays hidden.
+                       Dim cancel As New Timer With {.Interval = 1}
+                       AddHandler cancel.Tick, Sub()
+                                                   For Each p As FRM_COM09_001 In Application.OpenForms.OfType(Of FRM_COM09_001)()
+                                                       p.Controls.OfType(Of Button).Single().PerformClick()
+                                                   Next
+                                               End Sub
+                       cancel.Start()
+                       f.txtHaitYmdFr.Text = "20261201"
+                       Press(f, Keys.F1)
+                       cancel.Dispose()
+                       Assert.Equal("処理を中止しました。", TestUi.Messages.Last())
+                       Assert.False(f.spdBody.Visible)
                    End Sub)
     End Sub
 
