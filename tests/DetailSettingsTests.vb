@@ -42,7 +42,7 @@ Public Class DetailSettingsTests
     End Sub
 
     <Fact>
-    Public Sub WrongSlipNumberRangeKeepsTheDialogOpenAndEscLeavesTheConditions()
+    Public Sub WrongSlipOrOrderNumberRangeKeepsTheDialogOpenAndEscLeavesTheConditions()
         TestUi.Run(Sub()
                        Start()
                        Dim f As FRM_DL15_001 = ShowMain()
