@@ -22,7 +22,7 @@ Partial Class FRM_DL15_001
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FRM_DL15_001))
         Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.lblEstDate = New System.Windows.Forms.Label()
+        Me.lblHaitYmd = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.txtHaitYmdTo = New MiteRio.Ctl_GcColorDate(Me.components)
         Me.txtHaitYmdFr = New MiteRio.Ctl_GcColorDate(Me.components)
@@ -109,7 +109,7 @@ Partial Class FRM_DL15_001
         Me.Panel1.Controls.Add(Me.Label4)
         Me.Panel1.Controls.Add(Me.txtDenYmdTo)
         Me.Panel1.Controls.Add(Me.txtDenYmdFr)
-        Me.Panel1.Controls.Add(Me.lblEstDate)
+        Me.Panel1.Controls.Add(Me.lblHaitYmd)
         Me.Panel1.Controls.Add(Me.Label3)
         Me.Panel1.Controls.Add(Me.txtHaitYmdTo)
         Me.Panel1.Controls.Add(Me.txtHaitYmdFr)
@@ -125,16 +125,16 @@ Partial Class FRM_DL15_001
         Me.Panel1.Size = New System.Drawing.Size(788, 104)
         Me.Panel1.TabIndex = 0
         '
-        'lblEstDate
+        'lblHaitYmd
         '
-        Me.lblEstDate.BackColor = System.Drawing.Color.FromArgb(CType(CType(153, Byte), Integer), CType(CType(221, Byte), Integer), CType(CType(187, Byte), Integer))
-        Me.lblEstDate.ForeColor = System.Drawing.Color.Black
-        Me.lblEstDate.Location = New System.Drawing.Point(25, 46)
-        Me.lblEstDate.Name = "lblEstDate"
-        Me.lblEstDate.Size = New System.Drawing.Size(70, 19)
-        Me.lblEstDate.TabIndex = 40
-        Me.lblEstDate.Text = "出庫日"
-        Me.lblEstDate.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.lblHaitYmd.BackColor = System.Drawing.Color.FromArgb(CType(CType(153, Byte), Integer), CType(CType(221, Byte), Integer), CType(CType(187, Byte), Integer))
+        Me.lblHaitYmd.ForeColor = System.Drawing.Color.Black
+        Me.lblHaitYmd.Location = New System.Drawing.Point(25, 46)
+        Me.lblHaitYmd.Name = "lblHaitYmd"
+        Me.lblHaitYmd.Size = New System.Drawing.Size(70, 19)
+        Me.lblHaitYmd.TabIndex = 40
+        Me.lblHaitYmd.Text = "出庫日"
+        Me.lblHaitYmd.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
         'Label3
         '
@@ -543,7 +543,7 @@ Partial Class FRM_DL15_001
     Friend WithEvents spdBody As FarPoint.Win.Spread.FpSpread
     Friend WithEvents spdBody_Sheet1 As FarPoint.Win.Spread.SheetView
     Friend WithEvents chkPreview As Ctl_ColorCheck
-    Friend WithEvents lblEstDate As System.Windows.Forms.Label
+    Friend WithEvents lblHaitYmd As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents txtHaitYmdTo As Ctl_GcColorDate
     Friend WithEvents txtHaitYmdFr As Ctl_GcColorDate

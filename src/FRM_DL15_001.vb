@@ -617,9 +617,8 @@ Public Class FRM_DL15_001
                 ' right-aligned.
                 .Cells(0, enmCol.DenNo, .RowCount - 1, enmCol.DenNo).StyleName = C_STYLENAME_TEXT_RIGHT
 
-                For i As Integer = 0 To m_dtDenpyo.Rows.Count - 1
-                    Dim iRow As Integer = i
-                    drow = m_dtDenpyo.Rows(i)
+                For iRow As Integer = 0 To m_dtDenpyo.Rows.Count - 1
+                    drow = m_dtDenpyo.Rows(iRow)
 
                     .Cells(iRow, enmCol.HaitYmd).Text = Com06_DayFmt(drow("HAIT_YMD").ToString)                '0
                     .Cells(iRow, enmCol.DenYmd).Text = Com06_DayFmt(drow("DEN_YMD").ToString)                  '1
@@ -794,7 +793,7 @@ Public Class FRM_DL15_001
                 Exit Sub
             End If
 
-            If CheckZenkaiPritner(strPrinterNm, strMsg) < 0 Then
+            If CheckZenkaiPrinter(strPrinterNm, strMsg) < 0 Then
 
                 Exit Sub
             End If
@@ -895,7 +894,7 @@ Public Class FRM_DL15_001
     ''' <param name="PO_ErrMsg">エラーメッセージ</param>
     ''' <returns>0:正常/0以外:エラー</returns>
     ''' <remarks></remarks>
-    Private Function CheckZenkaiPritner(ByRef PO_PrinterNm As String, ByRef PO_ErrMsg As String) As Integer
+    Private Function CheckZenkaiPrinter(ByRef PO_PrinterNm As String, ByRef PO_ErrMsg As String) As Integer
         Dim intRet As Integer = RTN_ERR
 
         Try
@@ -1033,7 +1032,7 @@ Public Class FRM_DL15_001
         Dim strMsg As String = ""
         Dim intRet As Integer = RTN_ERR
         Dim iPage As Integer
-        Dim iWkRow, SaceY As Integer
+        Dim iWkRow, iOffsetY As Integer
 
         Try
             With Me.XlsxReport1
@@ -1060,11 +1059,11 @@ Public Class FRM_DL15_001
                             iPage += 1
                             Call MakeNewPage(iPage, drow)
                             ' Offsets restart at the top of the detail block on each new page. The
-                            ' first line of a slip uses offset 0 because SaceY starts at zero.
-                            SaceY = 0
+                            ' first line of a slip uses offset 0 because iOffsetY starts at zero.
+                            iOffsetY = 0
 
                         Else
-                            SaceY += 2
+                            iOffsetY += 2
 
                         End If
                     End If
@@ -1074,27 +1073,27 @@ Public Class FRM_DL15_001
                     If CInt(drow("LINE_NO")) = gunyTAX_LAST_LINE_NO Then
                         iWkRow = iWkRow - 1
                     Else
-                        .Cell("**行No", 0, SaceY).Value = CStr(drow("LINE_NO"))       '行No
+                        .Cell("**行No", 0, iOffsetY).Value = CStr(drow("LINE_NO"))       '行No
 
                         ' Code, name 1 and name 2 prefer the OUTHIN_ values and fall back to
                         ' HIN_CD, HIN_NM1 and KIKAKU when those are blank. CStr throws on DBNull,
                         ' so these columns must not be null.
                         If CStr(drow("OUTHIN_CD")).Trim = "" Then
-                            .Cell("**商品コード", 0, SaceY).Value = CStr(drow("HIN_CD"))
+                            .Cell("**商品コード", 0, iOffsetY).Value = CStr(drow("HIN_CD"))
                         Else
-                            .Cell("**商品コード", 0, SaceY).Value = CStr(drow("OUTHIN_CD"))         '商品略号
+                            .Cell("**商品コード", 0, iOffsetY).Value = CStr(drow("OUTHIN_CD"))         '商品略号
                         End If
 
                         If CStr(drow("OUTHIN_NM1")).Trim = "" Then
-                            .Cell("**品名１", 0, SaceY).Value = CStr(drow("HIN_NM1"))
+                            .Cell("**品名１", 0, iOffsetY).Value = CStr(drow("HIN_NM1"))
                         Else
-                            .Cell("**品名１", 0, SaceY).Value = CStr(drow("OUTHIN_NM1"))
+                            .Cell("**品名１", 0, iOffsetY).Value = CStr(drow("OUTHIN_NM1"))
                         End If
 
                         If CStr(drow("OUTHIN_NM2")).Trim = "" Then
-                            .Cell("**品名２", 0, SaceY).Value = CStr(drow("KIKAKU"))
+                            .Cell("**品名２", 0, iOffsetY).Value = CStr(drow("KIKAKU"))
                         Else
-                            .Cell("**品名２", 0, SaceY).Value = CStr(drow("OUTHIN_NM2"))
+                            .Cell("**品名２", 0, iOffsetY).Value = CStr(drow("OUTHIN_NM2"))
                         End If
 
 
@@ -1105,14 +1104,14 @@ Public Class FRM_DL15_001
                                     CStr(drow("DENKU_CD")) = "511" Or
                                     CStr(drow("DENKU_CD")) = "521" Or
                                     CStr(drow("DENKU_CD")) = "531" Then
-                            .Cell("**伝区", 0, SaceY).Value = CStr(drow("DENKU_RM"))               '伝区
+                            .Cell("**伝区", 0, iOffsetY).Value = CStr(drow("DENKU_RM"))               '伝区
                         End If
 
                         ' Lines with DENKU_CD 590 skip unit, quantity, pieces per case and case
                         ' count. Remarks and warehouse are still written.
                         If CStr(drow("DENKU_CD")) <> "590" Then
 
-                            .Cell("**単位", 0, SaceY).Value = CStr(drow("TANI_NM"))
+                            .Cell("**単位", 0, iOffsetY).Value = CStr(drow("TANI_NM"))
 
                             ' A zero quantity leaves the quantity cell empty.
                             If CDec(drow("SUR")) = 0 Then
@@ -1120,11 +1119,11 @@ Public Class FRM_DL15_001
                                 Select Case m_Joken.SurInjiDecZero
                                     Case enmInjiDecimalZero.Zero
                                         '数量
-                                        .Cell("**数量", 0, SaceY).Value = ToCurrency(ToEffectiveDigit_Zero(drow("SUR").ToString, FK01.gKetaSUR_SYOSU_DISP))
+                                        .Cell("**数量", 0, iOffsetY).Value = ToCurrency(ToEffectiveDigit_Zero(drow("SUR").ToString, FK01.gKetaSUR_SYOSU_DISP))
 
                                     Case enmInjiDecimalZero.Space
                                         '数量
-                                        .Cell("**数量", 0, SaceY).Value = ToCurrency(ToEffectiveDigit(drow("SUR").ToString, FK01.gKetaSUR_SYOSU_DISP))
+                                        .Cell("**数量", 0, iOffsetY).Value = ToCurrency(ToEffectiveDigit(drow("SUR").ToString, FK01.gKetaSUR_SYOSU_DISP))
 
                                     Case Else
                                         ' With no decimals shown the zeros must stay, since
@@ -1132,26 +1131,26 @@ Public Class FRM_DL15_001
                                         ' "12.500" prints as "12.5" and "12.000" as "12".
                                         If FK01.gKetaSUR_SYOSU_DISP = 0 Then
                                             '数量
-                                            .Cell("**数量", 0, SaceY).Value = ToCurrency(ToEffectiveDigit_Zero(drow("SUR").ToString, FK01.gKetaSUR_SYOSU_DISP))
+                                            .Cell("**数量", 0, iOffsetY).Value = ToCurrency(ToEffectiveDigit_Zero(drow("SUR").ToString, FK01.gKetaSUR_SYOSU_DISP))
                                         Else
                                             '数量
-                                            .Cell("**数量", 0, SaceY).Value = ToCurrency(ToEffectiveDigit_Zero(drow("SUR").ToString, FK01.gKetaSUR_SYOSU_DISP)).TrimEnd("0"c).TrimEnd("."c)
+                                            .Cell("**数量", 0, iOffsetY).Value = ToCurrency(ToEffectiveDigit_Zero(drow("SUR").ToString, FK01.gKetaSUR_SYOSU_DISP)).TrimEnd("0"c).TrimEnd("."c)
                                         End If
                                 End Select
                             End If
 
 
                             If FK01.gunyUSE_IRISU_CASE = FKDef.genmKyokaKbn.Ari Then
-                                .Cell("**入数", 0, SaceY).Value = ToEffectiveDigit(drow("IRI_SUR").ToString, 0)
-                                .Cell("**ケース数", 0, SaceY).Value = ToEffectiveDigit(drow("CASE_SUR").ToString, 0)
+                                .Cell("**入数", 0, iOffsetY).Value = ToEffectiveDigit(drow("IRI_SUR").ToString, 0)
+                                .Cell("**ケース数", 0, iOffsetY).Value = ToEffectiveDigit(drow("CASE_SUR").ToString, 0)
                             Else
-                                .Cell("**入数", 0, SaceY).Value = ""
-                                .Cell("**ケース数", 0, SaceY).Value = ""
+                                .Cell("**入数", 0, iOffsetY).Value = ""
+                                .Cell("**ケース数", 0, iOffsetY).Value = ""
                             End If
                         End If
 
-                        .Cell("**備考", 0, SaceY).Value = drow("BIKOU")
-                        .Cell("**倉庫略名", 0, SaceY).Value = drow("SOUKO_RM")
+                        .Cell("**備考", 0, iOffsetY).Value = drow("BIKOU")
+                        .Cell("**倉庫略名", 0, iOffsetY).Value = drow("SOUKO_RM")
                     End If
 
                     iWkRow += 1
@@ -1197,9 +1196,9 @@ Public Class FRM_DL15_001
                     objQrCd.DpiY = 600
                     objQrCd.Element = 30
                     objQrCd.Value = PI_dr("DATA_NO").ToString
-                    Dim Height As Double = objQrCd.GetScaleSize(BarCode.Unit.Centimeter).Height
-                    Dim Width As Double = objQrCd.GetScaleSize(BarCode.Unit.Centimeter).Width
-                    .Cell("**QRコード").Drawing.AddImage(objQrCd.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Png), Width, Height)
+                    Dim dblHeight As Double = objQrCd.GetScaleSize(BarCode.Unit.Centimeter).Height
+                    Dim dblWidth As Double = objQrCd.GetScaleSize(BarCode.Unit.Centimeter).Width
+                    .Cell("**QRコード").Drawing.AddImage(objQrCd.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Png), dblWidth, dblHeight)
                 End If
             Else
                 .Page.End()
@@ -1298,7 +1297,7 @@ Public Class FRM_DL15_001
     End Sub
 #End Region
 
-#Region "STEP99-4:ini ファイル読込み"
+#Region "ini ファイル読込み"
     ''' <summary>
     ''' iniファイルから各項目へデータを取得する処理
     ''' </summary>
@@ -1411,7 +1410,7 @@ Public Class FRM_DL15_001
     ''' Handles the shipping start date. When the end date is earlier, compared as text, it is
     ''' raised to the start date.
     ''' </summary>
-    Private Sub txtDenYmdFr_Validated(sender As Object, e As EventArgs) Handles txtHaitYmdFr.Validated
+    Private Sub txtHaitYmdFr_Validated(sender As Object, e As EventArgs) Handles txtHaitYmdFr.Validated
         With Me.txtHaitYmdTo
             If .Text.Trim <> "" Then
                 If .Text < Trim(Me.txtHaitYmdFr.Text) Then
