@@ -29,7 +29,7 @@ Partial Class FRM_DL15_002
         Me.GcShortcut1 = New GrapeCity.Win.Editors.GcShortcut(Me.components)
         Me.grpJoken2 = New System.Windows.Forms.GroupBox()
         Me.pnlMark = New System.Windows.Forms.Panel()
-        Me.radoMarkOff = New MiteRio.Ctl_ColorRadio()
+        Me.radMarkOff = New MiteRio.Ctl_ColorRadio()
         Me.radMarkOn = New MiteRio.Ctl_ColorRadio()
         Me.radMarkAll = New MiteRio.Ctl_ColorRadio()
         Me.cboJigyou = New MiteRio.Ctl_GcColorCombo(Me.components)
@@ -72,7 +72,7 @@ Partial Class FRM_DL15_002
         Me.txtBikou = New MiteRio.Ctl_GcColorText(Me.components)
         Me.lblHinNm = New System.Windows.Forms.Label()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.lblEstNo = New System.Windows.Forms.Label()
+        Me.lblDenNo = New System.Windows.Forms.Label()
         Me.lblNoUsed08 = New System.Windows.Forms.Label()
         Me.txtTokskNm = New MiteRio.Ctl_GcColorText(Me.components)
         Me.lblBiko = New System.Windows.Forms.Label()
@@ -196,7 +196,7 @@ Partial Class FRM_DL15_002
         Me.grpJoken2.Controls.Add(Me.txtBikou)
         Me.grpJoken2.Controls.Add(Me.lblHinNm)
         Me.grpJoken2.Controls.Add(Me.Label1)
-        Me.grpJoken2.Controls.Add(Me.lblEstNo)
+        Me.grpJoken2.Controls.Add(Me.lblDenNo)
         Me.grpJoken2.Controls.Add(Me.lblNoUsed08)
         Me.grpJoken2.Controls.Add(Me.txtTokskNm)
         Me.grpJoken2.Controls.Add(Me.lblBiko)
@@ -216,7 +216,7 @@ Partial Class FRM_DL15_002
         'pnlMark
         '
         Me.pnlMark.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.pnlMark.Controls.Add(Me.radoMarkOff)
+        Me.pnlMark.Controls.Add(Me.radMarkOff)
         Me.pnlMark.Controls.Add(Me.radMarkOn)
         Me.pnlMark.Controls.Add(Me.radMarkAll)
         Me.pnlMark.Location = New System.Drawing.Point(420, 163)
@@ -224,14 +224,14 @@ Partial Class FRM_DL15_002
         Me.pnlMark.Size = New System.Drawing.Size(171, 19)
         Me.pnlMark.TabIndex = 19
         '
-        'radoMarkOff
+        'radMarkOff
         '
-        Me.radoMarkOff.Location = New System.Drawing.Point(116, 0)
-        Me.radoMarkOff.Name = "radoMarkOff"
-        Me.radoMarkOff.Size = New System.Drawing.Size(46, 17)
-        Me.radoMarkOff.TabIndex = 20
-        Me.radoMarkOff.Text = "OFF"
-        Me.radoMarkOff.UseVisualStyleBackColor = True
+        Me.radMarkOff.Location = New System.Drawing.Point(116, 0)
+        Me.radMarkOff.Name = "radMarkOff"
+        Me.radMarkOff.Size = New System.Drawing.Size(46, 17)
+        Me.radMarkOff.TabIndex = 20
+        Me.radMarkOff.Text = "OFF"
+        Me.radMarkOff.UseVisualStyleBackColor = True
         '
         'radMarkOn
         '
@@ -833,16 +833,16 @@ Partial Class FRM_DL15_002
         Me.Label1.Text = "受注No"
         Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'lblEstNo
+        'lblDenNo
         '
-        Me.lblEstNo.BackColor = System.Drawing.Color.FromArgb(CType(CType(153, Byte), Integer), CType(CType(221, Byte), Integer), CType(CType(187, Byte), Integer))
-        Me.lblEstNo.ForeColor = System.Drawing.Color.Black
-        Me.lblEstNo.Location = New System.Drawing.Point(12, 14)
-        Me.lblEstNo.Name = "lblEstNo"
-        Me.lblEstNo.Size = New System.Drawing.Size(63, 19)
-        Me.lblEstNo.TabIndex = 0
-        Me.lblEstNo.Text = "売上No"
-        Me.lblEstNo.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.lblDenNo.BackColor = System.Drawing.Color.FromArgb(CType(CType(153, Byte), Integer), CType(CType(221, Byte), Integer), CType(CType(187, Byte), Integer))
+        Me.lblDenNo.ForeColor = System.Drawing.Color.Black
+        Me.lblDenNo.Location = New System.Drawing.Point(12, 14)
+        Me.lblDenNo.Name = "lblDenNo"
+        Me.lblDenNo.Size = New System.Drawing.Size(63, 19)
+        Me.lblDenNo.TabIndex = 0
+        Me.lblDenNo.Text = "売上No"
+        Me.lblDenNo.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
         'lblNoUsed08
         '
@@ -1206,7 +1206,7 @@ Partial Class FRM_DL15_002
     Friend WithEvents GcShortcut1 As GrapeCity.Win.Editors.GcShortcut
     Friend WithEvents grpJoken2 As System.Windows.Forms.GroupBox
     Friend WithEvents pnlMark As System.Windows.Forms.Panel
-    Friend WithEvents radoMarkOff As MiteRio.Ctl_ColorRadio
+    Friend WithEvents radMarkOff As MiteRio.Ctl_ColorRadio
     Friend WithEvents radMarkOn As MiteRio.Ctl_ColorRadio
     Friend WithEvents radMarkAll As MiteRio.Ctl_ColorRadio
     Friend WithEvents cboJigyou As MiteRio.Ctl_GcColorCombo
@@ -1243,7 +1243,7 @@ Partial Class FRM_DL15_002
     Friend WithEvents lblShohin As System.Windows.Forms.Label
     Friend WithEvents txtBikou As MiteRio.Ctl_GcColorText
     Friend WithEvents lblHinNm As System.Windows.Forms.Label
-    Friend WithEvents lblEstNo As System.Windows.Forms.Label
+    Friend WithEvents lblDenNo As System.Windows.Forms.Label
     Friend WithEvents lblNoUsed08 As System.Windows.Forms.Label
     Friend WithEvents lblBiko As System.Windows.Forms.Label
     Friend WithEvents txtNonyuNm As MiteRio.Ctl_GcColorText

@@ -124,12 +124,12 @@ Public Class FRM_DL15_002
     End Sub
 
     ''' <summary>
-    ''' Returns 0 when the ranges are consistent and -255 otherwise. On a range error it shows its
-    ''' own message and leaves PO_ErrMsg empty. PO_ErrMsg is only filled on an exception.
+    ''' Returns RTN_OK when the ranges are consistent and RTN_ERR otherwise. On a range error it
+    ''' shows its own message and leaves PO_ErrMsg empty. PO_ErrMsg is only filled on an exception.
     ''' </summary>
     Private Function ErrCheck(ByRef PO_ErrMsg As String) As Integer
 
-        ErrCheck = -255
+        ErrCheck = RTN_ERR
 
         Try
             PO_ErrMsg = ""
@@ -170,7 +170,7 @@ Public Class FRM_DL15_002
             End If
 
 
-            ErrCheck = 0
+            ErrCheck = RTN_OK
         Catch ex As Exception
             Dim st As New StackTrace()
             PO_ErrMsg = ex.Message & vbNewLine & vbNewLine & st.GetFrame(0).GetMethod.ReflectedType.ToString & vbNewLine & st.GetFrame(0).GetMethod.Name
@@ -179,13 +179,13 @@ Public Class FRM_DL15_002
 
     Private Function InitPrinter(ByRef PO_ErrMsg As String) As Integer
 
-        InitPrinter = -255
+        InitPrinter = RTN_ERR
 
         Dim strMsg As String = ""
         Try
 
             Dim strZenkaiPrntName As String = ""
-            Dim strMainrinterName As String = ""
+            Dim strMainPrinterName As String = ""
 
             ' A saved name is only used when the read returns 0 and the value is non-empty.
             If Com05_IniGet(FK01.gstrMyPgIniFullPath, Replace(Me.Name, "002", "001"), "ZenkaiPrinterName", strMsg) = 0 And strMsg <> "" Then
@@ -196,24 +196,24 @@ Public Class FRM_DL15_002
             Dim strWrk As String = Com02_CheckWanPrinter(strZenkaiPrntName, "", False)
 
             'プリンターコンボボックスの設定
-            Dim astrPrinter() As String = FK04_GetPrinter(strMainrinterName)
+            Dim astrPrinter() As String = FK04_GetPrinter(strMainPrinterName)
 
             For intI = 0 To astrPrinter.Length - 1
                 Me.cboPrinter.AddList(astrPrinter(intI), astrPrinter(intI))
             Next
 
             ' Only the name returned by Com02_CheckWanPrinter is used. An empty result falls back
-            ' to strMainrinterName.
+            ' to strMainPrinterName.
             If strWrk <> "" Then
                 FK04_GetComboSelectIndex(cboPrinter, strWrk, True, 0, 1)
             Else
-                FK04_GetComboSelectIndex(cboPrinter, strMainrinterName, True, 0, 1)
+                FK04_GetComboSelectIndex(cboPrinter, strMainPrinterName, True, 0, 1)
                 ' Otherwise the first printer is selected, so a selection exists whenever the list
                 ' is not empty.
                 If cboPrinter.SelectedIndex = -1 And cboPrinter.Items.Count > 0 Then cboPrinter.SelectedIndex = 0
             End If
 
-            InitPrinter = 0
+            InitPrinter = RTN_OK
         Catch ex As Exception
             Dim st As New StackTrace()
             PO_ErrMsg = ex.Message & vbNewLine & vbNewLine & st.GetFrame(0).GetMethod.ReflectedType.ToString & vbNewLine & st.GetFrame(0).GetMethod.Name
@@ -223,7 +223,7 @@ Public Class FRM_DL15_002
 
     Private Function InitControl(ByRef PO_ErrMsg As String) As Integer
 
-        InitControl = -255
+        InitControl = RTN_ERR
 
         Try
             With m_Joken
@@ -272,7 +272,7 @@ Public Class FRM_DL15_002
                     Case MDL_DL15_001.enmMark.MarkOn
                         radMarkOn.Checked = True
                     Case MDL_DL15_001.enmMark.MarkOff
-                        radoMarkOff.Checked = True
+                        radMarkOff.Checked = True
                     Case Else
                         radMarkAll.Checked = True
                 End Select
@@ -282,7 +282,7 @@ Public Class FRM_DL15_002
                 chkSortTokskCd.Checked = .SortTokskCd
                 chkSokudenPreviewOn.Checked = .SokudenPreviewOn
             End With
-            InitControl = 0
+            InitControl = RTN_OK
         Catch ex As Exception
             Dim st As New StackTrace()
             PO_ErrMsg = ex.Message & vbNewLine & vbNewLine & st.GetFrame(0).GetMethod.ReflectedType.ToString & vbNewLine & st.GetFrame(0).GetMethod.Name
@@ -291,7 +291,7 @@ Public Class FRM_DL15_002
 
     Private Function SetJoken(ByRef PO_ErrMsg As String) As Integer
 
-        SetJoken = -255
+        SetJoken = RTN_ERR
 
         Try
             With m_Joken
@@ -338,7 +338,7 @@ Public Class FRM_DL15_002
                 Select Case True
                     Case radMarkOn.Checked
                         .Mark = MDL_DL15_001.enmMark.MarkOn
-                    Case radoMarkOff.Checked
+                    Case radMarkOff.Checked
                         .Mark = MDL_DL15_001.enmMark.MarkOff
                     ' Anything other than ON or OFF is stored as All.
                     Case Else
@@ -351,7 +351,7 @@ Public Class FRM_DL15_002
                 .SokudenPreviewOn = chkSokudenPreviewOn.Checked
 
             End With
-            SetJoken = 0
+            SetJoken = RTN_OK
         Catch ex As Exception
             Dim st As New StackTrace()
             PO_ErrMsg = ex.Message & vbNewLine & vbNewLine & st.GetFrame(0).GetMethod.ReflectedType.ToString & vbNewLine & st.GetFrame(0).GetMethod.Name
