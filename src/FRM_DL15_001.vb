@@ -846,7 +846,7 @@ Public Class FRM_DL15_001
             dlgPreView = Nothing
 
             '発行済にする
-            Call UpdateFl_DEN_FL(strMsg)
+            Call UpdateFl_SYU_LIST_FL(strMsg)
 
             Exit Sub
 

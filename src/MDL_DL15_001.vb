@@ -147,7 +147,7 @@ Module MDL_DL15_001
     Public Function GetData_Denpyo(ByRef PO_ds As DataSet, ByRef PO_ErrMsg As String) As Integer
 
         Dim wws As New StringBuilder
-        Dim iRtn As Integer = -255
+        Dim iRtn As Integer = RTN_ERR
 
         Try
             PO_ErrMsg = ""
@@ -178,7 +178,7 @@ Module MDL_DL15_001
             wws.AppendLine(" LEFT JOIN M29_TANTO AS TN ON TN.TAN_CD = H.TAN_CD AND TN.KAISYA_CD = '" & gstrKaiCd & "' ")
             wws.AppendLine(" LEFT JOIN M29_TANTO AS INP ON INP.TAN_CD = H.INPMAN AND INP.KAISYA_CD = '" & gstrKaiCd & "' ")
 
-            ' Built before WHERE is appended. On failure it returns -255 with the message from
+            ' Built before WHERE is appended. On failure it returns RTN_ERR with the message from
             ' SubMakeJokenSql.
             If SubMakeJokenSql(PO_ErrMsg) <> 0 Then
                 Exit Try
@@ -207,7 +207,7 @@ Module MDL_DL15_001
 
             m_dtDenpyo = PO_ds.Tables("Denpyo")
 
-            iRtn = 0
+            iRtn = RTN_OK
 
         Catch ex As Exception
             ' Frame 0 is this method, so the message names this module and method.
@@ -222,16 +222,14 @@ Module MDL_DL15_001
     End Function
 
     ''' <summary>
-    ''' Rebuilds m_JokenSql from m_Joken and returns 0. If a number field doesn't parse, it returns
-    ''' -255 with PO_ErrMsg set and m_JokenSql left partly built.
+    ''' Rebuilds m_JokenSql from m_Joken and returns RTN_OK. If a number field doesn't parse, it
+    ''' returns RTN_ERR with PO_ErrMsg set and m_JokenSql left partly built.
     ''' </summary>
     Public Function SubMakeJokenSql(ByRef PO_ErrMsg As String) As Integer
 
         m_JokenSql.Length = 0
 
-        Dim iRtn As Integer = -255
-
-        Dim wrs As New DataSet
+        Dim iRtn As Integer = RTN_ERR
 
         With m_Joken
 
@@ -386,7 +384,7 @@ Module MDL_DL15_001
 
         End With
 
-        iRtn = 0
+        iRtn = RTN_OK
         Return iRtn
 
     End Function
@@ -417,7 +415,7 @@ Module MDL_DL15_001
     Public Function GetData_Meisai(ByRef PO_ds As DataSet, ByRef PO_ErrMsg As String) As Integer
 
         Dim wws As New StringBuilder
-        Dim iRtn As Integer = -255
+        Dim iRtn As Integer = RTN_ERR
 
         Try
             PO_ErrMsg = ""
@@ -544,7 +542,7 @@ Module MDL_DL15_001
 
             m_dtMeisai = PO_ds.Tables("Meisai")
 
-            iRtn = 0
+            iRtn = RTN_OK
         Catch ex As Exception
             Dim st As New StackTrace()
             Dim sf As StackFrame = st.GetFrame(0)
@@ -563,12 +561,12 @@ Module MDL_DL15_001
     '''　<returns> 0=OK,0以外=NG</returns>
     '''　<remarks></remarks>
     ''------------------------------------------------------------------------------------------
-    Public Function UpdateFl_DEN_FL(ByRef PO_ErrMsg As String) As Integer
+    Public Function UpdateFl_SYU_LIST_FL(ByRef PO_ErrMsg As String) As Integer
 
         Dim wws As New StringBuilder
         Dim ErrCD As Com01Def.Com01Err
         '戻り値
-        Dim iRtn As Integer = -255
+        Dim iRtn As Integer = RTN_ERR
         Dim bolTran As Boolean = False
         Dim strData_No As String
         Dim wds As DataSet
@@ -622,12 +620,12 @@ Module MDL_DL15_001
                 End If
             Next
 
-            ' If Commit throws, bolTran is still True and iRtn is still -255, so Finally rolls
+            ' If Commit throws, bolTran is still True and iRtn is still RTN_ERR, so Finally rolls
             ' back.
             gcnnMain.Commit()
             bolTran = False
 
-            iRtn = 0
+            iRtn = RTN_OK
 
         Catch ex As Exception
             Dim st As New StackTrace()
